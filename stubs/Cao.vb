@@ -9,12 +9,6 @@
 Public Class CaoComObject
 End Class
 
-Friend Module CaoComSupport
-    Friend Function NewUnknown(ByVal aggregator As IntPtr) As IntPtr
-        Return Marshal.GetIUnknownForObject(New Object)
-    End Function
-End Module
-
 ''' <summary>
 ''' Objects that an Index finds: an object's Index is its place here.
 ''' </summary>
@@ -27,13 +21,7 @@ Public Class CaoCollection(Of T)
 End Class
 
 Public Class CaoEngine
-    Private ReadOnly m_workspaces As New List(Of CaoWorkspace) From {New CaoWorkspace}
-
-    Public ReadOnly Property Workspaces As List(Of CaoWorkspace)
-        Get
-            Return m_workspaces
-        End Get
-    End Property
+    Public ReadOnly Property Workspaces As New List(Of CaoWorkspace) From {New CaoWorkspace}
 End Class
 
 Public Class CaoWorkspace
@@ -54,45 +42,56 @@ Public Class CaoWorkspace
     End Function
 End Class
 
-Public Class CaoController
+''' <summary>
+''' An object that a collection holds: its Index is its place there. A COM object to Mono.
+''' </summary>
+Public Class CaoItem
     Inherits CaoComObject
 
-    Private ReadOnly m_owner As CaoCollection(Of CaoController)
+    Private ReadOnly m_owner As IList
+
+    ' Each class built on this one registers this callback in its own Shared Sub New: Mono looks it
+    ' up by the class that is created.
+    Protected Shared Function NewUnknown(ByVal aggregator As IntPtr) As IntPtr
+        Return Marshal.GetIUnknownForObject(New Object)
+    End Function
+
+    Friend Sub New(ByVal owner As IList)
+        m_owner = owner
+    End Sub
+
+    Public ReadOnly Property Index As Integer
+        Get
+            Return m_owner.IndexOf(Me)
+        End Get
+    End Property
+End Class
+
+Public Class CaoController
+    Inherits CaoItem
+
     Private ReadOnly m_imagePath As String
-    Private ReadOnly m_files As New CaoCollection(Of CaoFile)
+    Public ReadOnly Property Files As New CaoCollection(Of CaoFile)
 
     Shared Sub New()
         ExtensibleClassFactory.RegisterObjectCreationCallback(AddressOf NewUnknown)
     End Sub
 
     Friend Sub New(ByVal owner As CaoCollection(Of CaoController), ByVal imagePath As String)
-        m_owner = owner
+        MyBase.New(owner.Items)
         m_imagePath = imagePath
     End Sub
 
-    Public ReadOnly Property Index As Integer
-        Get
-            Return m_owner.Items.IndexOf(Me)
-        End Get
-    End Property
-
-    Public ReadOnly Property Files As CaoCollection(Of CaoFile)
-        Get
-            Return m_files
-        End Get
-    End Property
-
     Public Function AddFile(ByVal name As String, ByVal [option] As String) As CaoFile
-        Dim picture As New CaoFile(m_files, m_imagePath)
-        m_files.Items.Add(picture)
+        Dim picture As New CaoFile(Files, m_imagePath)
+        Files.Items.Add(picture)
         Return picture
     End Function
 End Class
 
 Public Class CaoFile
-    Inherits CaoComObject
+    Inherits CaoItem
 
-    Private ReadOnly m_owner As CaoCollection(Of CaoFile)
     Private ReadOnly m_imagePath As String
 
     Shared Sub New()
@@ -100,15 +99,9 @@ Public Class CaoFile
     End Sub
 
     Friend Sub New(ByVal owner As CaoCollection(Of CaoFile), ByVal imagePath As String)
-        m_owner = owner
+        MyBase.New(owner.Items)
         m_imagePath = imagePath
     End Sub
-
-    Public ReadOnly Property Index As Integer
-        Get
-            Return m_owner.Items.IndexOf(Me)
-        End Get
-    End Property
 
     ''' <summary>
     ''' Each read grabs a frame: the bytes of the camera's picture file, as they are.
