@@ -67,7 +67,7 @@ Public Class Form1Tests
     <Fact>
     Public Sub StartOpensTheWindowOnWorkspaceZeroWithAnEmptyOption()
         Assert.True(m_form.Visible)
-        Assert.NotNull(FormField("caoWS"))
+        Assert.Same(CType(FormField("caoEng"), CaoEngine).Workspaces.Item(0), FormField("caoWS"))
         Assert.Equal(String.Empty, m_form.Controls("optionGroupBox").Controls("txtOption").Text)
     End Sub
 
