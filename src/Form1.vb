@@ -31,7 +31,9 @@ Public Class Form1
         ' The stream is not closed, because an Image created by FromStream needs its stream open
         ' for as long as the image is used.
         Dim ms As MemoryStream = New MemoryStream(image_bytes)
+        Dim oldImage As System.Drawing.Image = PictureBox1.Image
         PictureBox1.Image = System.Drawing.Image.FromStream(ms)
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
@@ -85,7 +87,7 @@ Public Class Form1
             caoWS.Controllers.Remove(ctrlCamera.Index)
 
             '確保したオブジェクトの解放
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_filePicture)
+            If m_filePicture IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_filePicture)
             System.Runtime.InteropServices.Marshal.ReleaseComObject(ctrlCamera)
 
             '2回目以降の追加に備え未定義にしておく
