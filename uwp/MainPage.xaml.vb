@@ -71,10 +71,14 @@ Public NotInheritable Class MainPage
     End Sub
     ''' <summary>
     ''' Uses the device list from the last enumeration and always opens myCamera(0), whatever
-    ''' the combo box shows. Errors are caught and ignored, so no dialog appears and the shutter
-    ''' button keeps its state.
+    ''' the combo box shows. The previous capture is released first. A failure shows the
+    ''' no-camera message and disables the shutter button; a later restart that works enables it.
     ''' </summary>
     Private Async Function CameraRestart() As Task
+        If myMediaCapture IsNot Nothing Then
+            CaptureElement1.Source = Nothing
+            myMediaCapture.Dispose()
+        End If
         myMediaCapture = New MediaCapture
         Try
             Dim mySetting As New MediaCaptureInitializationSettings
@@ -86,7 +90,9 @@ Public NotInheritable Class MainPage
             CaptureElement1.Source = myMediaCapture
             'キャプチャを開始
             Await myMediaCapture.StartPreviewAsync()
+            shutterButton.IsEnabled = True
         Catch
+            ErrorShow()
         End Try
     End Function
     ''' <summary>
@@ -135,12 +141,13 @@ Public NotInheritable Class MainPage
 
         'フォルダーを作成。既存なら開くだけ
         Dim cameraFolder As StorageFolder = KnownFolders.PicturesLibrary
-        ' With the default collision option, CreateFileAsync fails if the name exists. The
-        ' name has one-second precision, so two presses within the same second collide.
+        ' The name has one-second precision, so a second press within the same second gets a
+        ' unique name from CreateFileAsync.
         Dim SubFolder As StorageFolder = Await cameraFolder.CreateFolderAsync("CameraSample",
                                                                               CreationCollisionOption.OpenIfExists)
         'ファイル作成は撮影ボタンごとに作成する
-        myFile = Await SubFolder.CreateFileAsync(DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") & ".png")
+        myFile = Await SubFolder.CreateFileAsync(DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") & ".png",
+                                                CreationCollisionOption.GenerateUniqueName)
         saveImageFileName = DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") & ".png"
 
         'キャプチャーの品質を指定する
@@ -158,12 +165,13 @@ Public NotInheritable Class MainPage
 
         '保存されているピクチャーファイルを変数myPictureFilesに格納する
         Index = myPictureFiles.Count
-        ' The folder holds at least the file just written, so Index is at least 1, and Index -
-        ' 1 is the last entry of the listing.
         saveBmp = New BitmapImage
 
         'ファイルからストリームを開く
-        saveBmp.SetSource(Await myPictureFiles(Index - 1).OpenReadAsync())
+        ' SetSource reads the whole picture before it returns, so the stream is closed after it.
+        Using stream As IRandomAccessStream = Await myFile.OpenReadAsync()
+            saveBmp.SetSource(stream)
+        End Using
         'XAMLでリソース描画して表示
         Image1.Source = saveBmp
 
