@@ -29,8 +29,7 @@ Public NotInheritable Class MainPage
                                                                               CreationCollisionOption.OpenIfExists)
 
         '[cameraSample]フォルダー内のファイルリストを取得
-        Dim _pictureFiles = Await SubFolder.GetFilesAsync()
-        Dim PictureFiles = _pictureFiles
+        Dim PictureFiles = Await SubFolder.GetFilesAsync()
 
         'ビューの状態が変化するとイベントハンドラが呼ばれる(表示非表示状態)
         AddHandler Windows.UI.Xaml.Window.Current.VisibilityChanged, AddressOf Current_Changed
