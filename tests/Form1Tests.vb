@@ -1,5 +1,6 @@
 ''' <summary>
-''' The four jobs of Form1, clicked as a user would, with the stand-in camera of stubs/.
+''' Form1's start, Add controller, GetImage and Save..., clicked as a user would, with the stand-in
+''' camera of stubs/.
 ''' </summary>
 Public Class Form1Tests
     Implements IDisposable
@@ -9,7 +10,7 @@ Public Class Form1Tests
 
     Public Sub New()
         Directory.CreateDirectory(m_dir)
-        CType(m_form.Controls("optionGroupBox").Controls("txtOption"), TextBox).Text = "left over"
+        m_form.Controls("optionGroupBox").Controls("txtOption").Text = "left over"
         m_form.Show()
     End Sub
 
